@@ -145,7 +145,7 @@ Public Class Form1
         sesja_KNT = JK_OPT_Login.CreateSession
         rKontrahent_KNT = sesja_KNT.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='!NIEOKREŚLONY!'")
 
-        rKontrahent_KNT.NipE = pom_tab_TraNag_row.Item("Nip").ToString.Replace(" ", "").Replace("-", "").Trim
+        rKontrahent_KNT.NipE = pom_tab_TraNag_row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim
         rKontrahent_KNT.Nazwa1 = Mid(pom_tab_TraNag_row.Item(6) & "", 1, 50)
         rKontrahent_KNT.Nazwa2 = Mid(pom_tab_TraNag_row.Item(6) & "", 51, 50)
         rKontrahent_KNT.Nazwa3 = Mid(pom_tab_TraNag_row.Item(6) & "", 101, 50)
@@ -256,8 +256,8 @@ Public Class Form1
                     oo()
                 End Try
                 ' Dodaj_Vat starts a new document only when column 1 changes from one row to the
-                ' next, so all rows of one invoice must stay adjacent after this sort by the third
-                ' column.
+                ' next, so all rows of one invoice must stay adjacent after this sort by the second
+                ' column (F2, the document number).
                 _DataTable = _DataTable.Select("1=1", "F2 ASC").CopyToDataTable
 
                 Button_Zapisz.Enabled = True
@@ -277,6 +277,7 @@ Public Class Form1
 
             Dim i = -1
             Dim ost_dok = ""
+            Dim vat As CDNRVAT.VATClass = Nothing
             For Each row As DataRow In _DataTable.Rows
                 i = i + 1
 
@@ -286,10 +287,7 @@ Public Class Form1
                     TSL_Status.Text = "Generuję zapisy vat dla kontrahenta: " & row.Item(6)
                     My.Application.DoEvents()
                     Try
-                        ' A local declared without an initializer inside a loop keeps its value
-                        ' between iterations in VB, so vat still holds the previous row's document
-                        ' here.
-                        Dim vat As CDNRVAT.VATClass
+                        ' vat still holds the previous row's document here.
 
                         Dim obj_pom
 
@@ -299,16 +297,7 @@ Public Class Form1
                         If ost_dok.Trim <> (row.Item(1) & "").trim() Then
 
 
-                            If ost_dok.Trim <> "" Then
-                                ' An empty result is treated as no duplicate; otherwise the
-                                ' previous document is only logged and its session is never saved.
-                                Dim sDuplikat As String = vat.SprawdzDuplikatVATEx(0)
-                                If sDuplikat = "" Then
-                                    Module_OPT_LogowanieAutomatyczne.JK_OPT_Sesja.Save()
-                                Else
-                                    dodajopis("#CBłąd generowania zapisu VAT! - duplikacja z dokumentem(ami): " & sDuplikat)
-                                End If
-                            End If
+                            If ost_dok.Trim <> "" Then Zapisz_Dokument(vat)
 
                             Module_OPT_LogowanieAutomatyczne.JK_OPT_Sesja = Module_OPT_LogowanieAutomatyczne.JK_OPT_Login.CreateSession
 
@@ -321,7 +310,7 @@ Public Class Form1
                                 If RadioButton1.Checked Then
                                     rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Tekst_Filtra(("Dz." & row.Item(0)).ToString) & "'")
                                 Else
-                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & Tekst_Filtra(row("Nip").ToString.Replace(" ", "").Replace("-", "").Trim) & "'")
+                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & Tekst_Filtra(row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim) & "'")
                                 End If
                             Catch ex As Exception
                                 rKontrahent = Dodaj_KNT(row)
@@ -382,6 +371,12 @@ Public Class Form1
 
                 End If
             Next
+            ' The last document has no next one to close it, so it is checked and saved here.
+            Try
+                If ost_dok.Trim <> "" Then Zapisz_Dokument(vat)
+            Catch ex As Exception
+                dodajopis("#CBłąd generowania zapisu VAT! " & vbNewLine & ex.Message)
+            End Try
 
             Module_OPT_LogowanieAutomatyczne.Wylogowanie()
             My.Application.DoEvents()
@@ -390,6 +385,19 @@ Public Class Form1
         TSL_Status.Text = ""
     End Sub
 
+
+    ''' <summary>
+    ''' Closes a document: an empty duplicate check saves its session; otherwise the document is
+    ''' only logged and its session is never saved.
+    ''' </summary>
+    Private Sub Zapisz_Dokument(ByVal vat As CDNRVAT.VATClass)
+        Dim sDuplikat As String = vat.SprawdzDuplikatVATEx(0)
+        If sDuplikat = "" Then
+            Module_OPT_LogowanieAutomatyczne.JK_OPT_Sesja.Save()
+        Else
+            dodajopis("#CBłąd generowania zapisu VAT! - duplikacja z dokumentem(ami): " & sDuplikat)
+        End If
+    End Sub
 
     Public Sub dodajopis(ByVal opis As String)
         Form_Status_Dodaj_Opis(opis, False, "", False, False)
