@@ -38,42 +38,47 @@ Public Class Form1Testy
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Runs the action on the next modal dialog, while the program waits for it.</summary>
-    Private Sub Przy_Dialogu(ByVal akcja As Action(Of Form))
-        Dim zegar As New Timer With {.Interval = 100}
-        AddHandler zegar.Tick, Sub()
-                                   Dim dialog = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(f) f.Modal)
-                                   If dialog Is Nothing Then Return
-                                   zegar.Stop()
-                                   akcja(dialog)
-                               End Sub
-        zegar.Start()
+    ''' <summary>Runs dzialanie; each action in turn gets the next modal dialog that it opens.</summary>
+    Private Sub Przy_Dialogach(ByVal dzialanie As Action, ByVal ParamArray akcje() As Action(Of Form))
+        Dim obsluzone As New List(Of Form)
+        Using zegar As New Timer With {.Interval = 100}
+            AddHandler zegar.Tick, Sub()
+                                       Dim dialog = Application.OpenForms.OfType(Of Form).LastOrDefault(Function(f) f.Modal AndAlso Not obsluzone.Contains(f))
+                                       If dialog Is Nothing OrElse obsluzone.Count = akcje.Length Then Return
+                                       obsluzone.Add(dialog)
+                                       akcje(obsluzone.Count - 1)(dialog)
+                                   End Sub
+            zegar.Start()
+            dzialanie()
+        End Using
     End Sub
 
     Private Shared Sub Kliknij(ByVal dialog As Form, ByVal przycisk As String)
         dialog.Controls.OfType(Of Button).First(Function(b) b.Text = przycisk).PerformClick()
     End Sub
 
-    ''' <summary>Writes the CSV and opens it with "Otwórz plik XLS"; Nothing cancels the file dialog.</summary>
-    Private Sub Wczytaj(ByVal wiersze As String())
+    ''' <summary>
+    ''' Writes the CSV and opens it with "Otwórz plik XLS" (Nothing cancels the file dialog); the
+    ''' further actions get the dialogs that follow.
+    ''' </summary>
+    Private Sub Wczytaj(ByVal wiersze As String(), ByVal ParamArray dalej() As Action(Of Form))
         Dim plik = Path.Combine(Folder, "faktury.csv")
         If wiersze IsNot Nothing Then File.WriteAllLines(plik, wiersze)
-        Przy_Dialogu(Sub(dialog)
-                         If wiersze Is Nothing Then Kliknij(dialog, "Cancel") : Return
-                         dialog.Controls.OfType(Of ComboBox).First(Function(c) c.Text = "*.csv").Text = plik
-                         Kliknij(dialog, "Open")
-                     End Sub)
-        Okno.Button_Wczytaj.PerformClick()
+        Dim wybierz As Action(Of Form) = Sub(dialog)
+                                             If wiersze Is Nothing Then Kliknij(dialog, "Cancel") : Return
+                                             dialog.Controls.OfType(Of ComboBox).First(Function(c) c.Text = "*.csv").Text = plik
+                                             Kliknij(dialog, "Open")
+                                         End Sub
+        Przy_Dialogach(AddressOf Okno.Button_Wczytaj.PerformClick, {wybierz}.Concat(dalej).ToArray)
     End Sub
 
     ''' <summary>Clicks "Rozpocznij import" and returns the title of a message it showed, if any.</summary>
     Private Function Importuj() As String
         Dim komunikat As String = Nothing
-        Przy_Dialogu(Sub(dialog)
-                         komunikat = dialog.Text
-                         dialog.Close()
-                     End Sub)
-        Okno.Button_Zapisz.PerformClick()
+        Przy_Dialogach(AddressOf Okno.Button_Zapisz.PerformClick, Sub(dialog)
+                                                                     komunikat = dialog.Text
+                                                                     dialog.Close()
+                                                                 End Sub)
         Return komunikat
     End Function
 
@@ -85,10 +90,6 @@ Public Class Form1Testy
 
     Private Function Firma() As XElement
         Return XDocument.Load(Path.Combine(Folder, "DEMO.xml")).Root
-    End Function
-
-    Private Shared Function Status() As String
-        Return Application.OpenForms.OfType(Of JK_Form_Status).Single.Controls(0).Text
     End Function
 
     <Fact>
@@ -115,17 +116,69 @@ Public Class Form1Testy
         Assert.False(File.Exists(Path.Combine(Folder, "schema.ini")))
 
         Dim komunikat As String = Nothing
-        File.WriteAllText(Path.Combine(Folder, "faktury.csv"), "K1,""FV/1")
-        Przy_Dialogu(Sub(dialog)
-                         dialog.Controls.OfType(Of ComboBox).First(Function(c) c.Text = "*.csv").Text = Path.Combine(Folder, "faktury.csv")
-                         Przy_Dialogu(Sub(blad)
-                                          komunikat = blad.Text
-                                          blad.Close()
-                                      End Sub)
-                         Kliknij(dialog, "Open")
-                     End Sub)
-        Okno.Button_Wczytaj.PerformClick()
+        Wczytaj({"K1,""FV/1"}, Sub(blad)
+                                  komunikat = blad.Text
+                                  blad.Close()
+                              End Sub)
         Assert.Equal("Błąd", komunikat)
         Assert.False(Okno.Button_Zapisz.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub Import_zapisuje_kazdy_dokument_a_duplikatu_ani_nieistniejacej_firmy_nie()
+        Uruchom()
+        Dim faktury = {Wiersz("K1", "FV/2", "FV", "Alfa", "123.45", "23.45", "Sprzedaż towarów"),
+                       Wiersz("K2", "FK/FV/1", "FK", "Beta", "-24.60", "-4.60", "Sprzedaż usług"),
+                       Wiersz("K1", "FV/1", "FV", "Alfa", "246.00", "46.00", "Sprzedaż towarów"),
+                       Wiersz("K1", "FV/1", "FV", "Alfa", "12.30", "2.30", "Sprzedaż usług"),
+                       Wiersz("K3", "FV/3", "FV", "Gamma", "100.00", "0.00", "Inne")}
+        Wczytaj(faktury)
+        Assert.Null(Importuj())
+        Dim dane = Firma()
+        Assert.Equal({"FK/FV/1 Dz.K2 FV/1", "FV/1 Dz.K1 ", "FV/2 Dz.K1 ", "FV/3 Dz.K3 "},
+                     dane.<RejestryVat>.Select(Function(r) r.<VaN_Dokument>.Value & " " & r.<VaN_KntKod>.Value & " " & r.<VaN_KorektaDo>.Value))
+        Assert.Equal({"1 -20 Sprzedaż usług ", "2 200 Sprzedaż towarów ", "2 10 Sprzedaż usług ", "3 100 Sprzedaż towarów ", "4 100  Inne"},
+                     dane.<ElementyVat>.Select(Function(e) e.<VaE_VaNID>.Value & " " & e.<VaE_Netto>.Value & " " & e.<VaE_Kategoria>.Value & " " & e.<VaE_KatOpis>.Value))
+        Assert.Equal({"!NIEOKREŚLONY!", "Dz.K2", "Dz.K1", "Dz.K3"}, dane.<Kontrahenci>.Select(Function(k) k.<Knt_Kod>.Value))
+
+        Wczytaj(faktury)
+        Assert.Null(Importuj())
+        Assert.Equal(4, Firma().<RejestryVat>.Count)
+        Dim status = Application.OpenForms.OfType(Of JK_Form_Status).Single.Controls(0).Text
+        Assert.Contains(vbLf & "Błąd generowania zapisu VAT! - duplikacja z dokumentem(ami): FV/3", status)
+
+        File.Delete(Path.Combine(Folder, "DEMO.xml"))
+        Wczytaj(faktury)
+        Assert.Equal("Błąd logowania do Optimy", Importuj())
+        Assert.False(File.Exists(Path.Combine(Folder, "DEMO.xml")))
+    End Sub
+
+    <Fact>
+    Public Sub Opcja_NIEOKRESLONY_z_okna_opcji_zastepuje_nowego_kontrahenta()
+        Uruchom()
+        Przy_Dialogach(Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(
+                           Okno._Form_Opcje, {New LinkLabelLinkClickedEventArgs(Okno._Form_Opcje.Links(0))}),
+                       Sub(opcje)
+                           opcje.Controls(0).Controls.OfType(Of ComboBox).Single.SelectedItem = "Tak"
+                           opcje.AcceptButton.PerformClick()
+                       End Sub)
+        Wczytaj({Wiersz("K9", "FV/9", "FV", "Delta SA", "246.00", "46.00", "Sprzedaż towarów")})
+        Importuj()
+        Dim dane = Firma()
+        Assert.Equal("!NIEOKREŚLONY! Delta SA 5213017228", dane.<RejestryVat>.<VaN_KntKod>.Value & " " &
+                     dane.<RejestryVat>.<VaN_KntNazwa>.Value & " " & dane.<RejestryVat>.<VaN_KntNip>.Value)
+        Assert.Single(dane.<Kontrahenci>)
+    End Sub
+
+    <Fact>
+    Public Sub Demo_oferuje_tylko_pierwsza_firme_i_nie_przelacza_polaczenia()
+        JK_Rejestry.Rejestr_Zapisz("Firmy Optima (Nazwa;Baza|Nazwa;Baza)", "FIRMA1;CDN_F1|FIRMA2;CDN_F2", False)
+        Uruchom()
+        Assert.Equal({"FIRMA1;CDN_F1"}, Okno.ComboBox_Bazy_Wielofirmowosc.Items.Cast(Of String))
+        Assert.Equal("Serwer: (local)   Baza: CDN_F1", Okno.SS_Gorny.Items(0).Text)
+        Dim polaczenie = Module_JK_Tabele.Connection_Baza
+        Okno.ComboBox_Bazy_Wielofirmowosc.SelectedIndex = -1
+        Okno.ComboBox_Bazy_Wielofirmowosc.SelectedIndex = 0
+        Assert.Same(polaczenie, Module_JK_Tabele.Connection_Baza)
     End Sub
 End Class
