@@ -16,7 +16,7 @@ Public Module module_jk_progres
     Public Sub JK_Progres_Pokaz_Center_Form(ByVal Form As Form, ByVal Progres As JK_Progress)
         Progres.Location = New Point(Form.Left + (Form.Width - Progres.Width) \ 2, Form.Top + (Form.Height - Progres.Height) \ 2)
         Progres.Show()
-        Progres.Refresh()
+        Application.DoEvents()
     End Sub
 
     Public Sub JK_Progres_Ukryj(ByVal Progres As JK_Progress)
