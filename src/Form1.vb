@@ -102,6 +102,7 @@ Public Class Form1
                 ' each import would create the contractor again.
                 rKontrahent_KNT.Akronim = ("Dz." & Mid(pom_tab_TraNag_row.Item(0) & "", 1, 20)).ToString
                 rKontrahent_KNT.Finalny = 1
+                rKontrahent_KNT.NipE = pom_tab_TraNag_row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim
 
 
                 ' The name is split into three 50-character fields. A 120-character name gives 50,
@@ -241,19 +242,23 @@ Public Class Form1
                 ' In the demo version only the first 5 rows are read.
                 Dim sCommand As String = "SELECT " & IIf(_Czy_Wersja_Demo, " TOP  5 ", "") & " * FROM [" & OpenFileDialog1.SafeFileName & "]"
                 Dim oConnection As New OleDb.OleDbConnection(sConnection)
-                oConnection.Open()
-                Dim oCommand As New OleDb.OleDbCommand(sCommand, oConnection)
-                Dim oDataAdapter As New OleDb.OleDbDataAdapter(oCommand)
-                oDataAdapter.Fill(_DataTable)
-                oDataAdapter.Dispose()
-                oCommand.Dispose()
-                oConnection.Close()
-                oConnection.Dispose()
                 Try
-                    ' A failure to remove schema.ini does not stop the import.
-                    SystemPlik.File.Delete(OpenFileDialog1.FileName.Replace(OpenFileDialog1.SafeFileName, "") & "schema.ini")
-                Catch ex As Exception
-                    oo()
+                    oConnection.Open()
+                    Dim oCommand As New OleDb.OleDbCommand(sCommand, oConnection)
+                    Dim oDataAdapter As New OleDb.OleDbDataAdapter(oCommand)
+                    oDataAdapter.Fill(_DataTable)
+                    oDataAdapter.Dispose()
+                    oCommand.Dispose()
+                    oConnection.Close()
+                Finally
+                    ' Also when the file cannot be read, the connection is released and schema.ini removed.
+                    oConnection.Dispose()
+                    Try
+                        ' A failure to remove schema.ini does not stop the import.
+                        SystemPlik.File.Delete(OpenFileDialog1.FileName.Replace(OpenFileDialog1.SafeFileName, "") & "schema.ini")
+                    Catch ex As Exception
+                        oo()
+                    End Try
                 End Try
                 ' Dodaj_Vat starts a new document only when column 1 changes from one row to the
                 ' next, so all rows of one invoice must stay adjacent after this sort by the second
@@ -308,7 +313,7 @@ Public Class Form1
                             ' exception is the signal to create a new one.
                             Try
                                 If RadioButton1.Checked Then
-                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Tekst_Filtra(("Dz." & row.Item(0)).ToString) & "'")
+                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Tekst_Filtra(("Dz." & Mid(row.Item(0) & "", 1, 20)).ToString) & "'")
                                 Else
                                     rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & Tekst_Filtra(row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim) & "'")
                                 End If

@@ -139,7 +139,8 @@ Public Class Form1Testy
                      dane.<RejestryVat>.Select(Function(r) r.<VaN_Dokument>.Value & " " & r.<VaN_KntKod>.Value & " " & r.<VaN_KorektaDo>.Value))
         Assert.Equal({"1 -20 Sprzedaż usług ", "2 200 Sprzedaż towarów ", "2 10 Sprzedaż usług ", "3 100 Sprzedaż towarów ", "4 100  Inne"},
                      dane.<ElementyVat>.Select(Function(e) e.<VaE_VaNID>.Value & " " & e.<VaE_Netto>.Value & " " & e.<VaE_Kategoria>.Value & " " & e.<VaE_KatOpis>.Value))
-        Assert.Equal({"!NIEOKREŚLONY!", "Dz.K2", "Dz.K1", "Dz.K3"}, dane.<Kontrahenci>.Select(Function(k) k.<Knt_Kod>.Value))
+        Assert.Equal({"!NIEOKREŚLONY! ", "Dz.K2 5213017228", "Dz.K1 5213017228", "Dz.K3 5213017228"},
+                     dane.<Kontrahenci>.Select(Function(k) k.<Knt_Kod>.Value & " " & k.<Knt_Nip>.Value))
 
         Wczytaj(faktury)
         Assert.Null(Importuj())
