@@ -85,9 +85,7 @@ Public Class Form1
     ''' is set or when adding fails, otherwise a newly created one.
     ''' </summary>
     Function Dodaj_KNT(ByVal pom_tab_TraNag_row As DataRow) As CDNHeal.Kontrahent
-        Dim rKontrahent_KNT As Kontrahent = New KontrahentClass
-
-        rKontrahent_KNT = Nothing
+        Dim rKontrahent_KNT As Kontrahent = Nothing
         If JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Używaj tylko kontrahenta !NIEOKREŚLONY! <Tak/Nie>", False).ToString.Trim.ToUpper = "TAK" Then
             Form_Status_Dodaj_Opis("#PUżyję kontrahenta: !NIEOKREŚLONY!", False, "", False, False)
             rKontrahent_KNT = Uzyj_KNT_Nieokreslony(rKontrahent_KNT, pom_tab_TraNag_row)
@@ -95,7 +93,6 @@ Public Class Form1
 
             sesja_KNT = JK_OPT_Login.CreateSession
             Try
-                sesja_KNT = JK_OPT_Login.CreateSession
                 Podmioty = sesja_KNT.CreateObject("CDN.Kontrahenci")
                 rKontrahent_KNT = Podmioty.addNew
                 ' This acronym must match the "Dz." form used for lookup in Dodaj_Vat, otherwise
@@ -280,12 +277,9 @@ Public Class Form1
             dodajopis("Liczba dokumentów do przeniesienia: " & CStr(_DataTable.Rows.Count) & _
           IIf(demo, " - wersja DEMO przenosi max 5 dokumentów.", ""))
 
-            Dim i = -1
             Dim ost_dok = ""
             Dim vat As CDNRVAT.VATClass = Nothing
             For Each row As DataRow In _DataTable.Rows
-                i = i + 1
-
                 ' Rows with an empty column 6 are skipped and never start or close a document.
                 If Not IsDBNull(row.Item(6)) Then
                     dodajopis("Generuję zapisy vat dla kontrahenta: " & row.Item(6))
@@ -293,8 +287,6 @@ Public Class Form1
                     My.Application.DoEvents()
                     Try
                         ' vat still holds the previous row's document here.
-
-                        Dim obj_pom
 
                         ' A change of document number closes the previous document: it is checked
                         ' for duplicates and saved before a new session and a new register entry
@@ -363,7 +355,6 @@ Public Class Form1
                         element.Netto = row.Item(13).ToString.Replace(".", ",") - row.Item(15).ToString.Replace(".", ",")
                         element.VAT = row.Item(15).ToString.Replace(".", ",")
 
-                        obj_pom = ""
                     Catch ex As Exception
                         If Not IsNothing(ex.InnerException) Then
                             dodajopis("#CBłąd generowania zapisu VAT! " & vbNewLine & ex.Message & vbNewLine & ex.InnerException.Message)
@@ -371,8 +362,6 @@ Public Class Form1
                             dodajopis("#CBłąd generowania zapisu VAT! " & vbNewLine & ex.Message)
                         End If
                     End Try
-
-                Else
 
                 End If
             Next
