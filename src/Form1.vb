@@ -86,7 +86,7 @@ Public Class Form1
     ''' </summary>
     Function Dodaj_KNT(ByVal pom_tab_TraNag_row As DataRow) As CDNHeal.Kontrahent
         Dim rKontrahent_KNT As Kontrahent = Nothing
-        If JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Używaj tylko kontrahenta !NIEOKREŚLONY! <Tak/Nie>", False).ToString.Trim.ToUpper = "TAK" Then
+        If JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Używaj tylko kontrahenta !NIEOKREŚLONY! <Tak/Nie>", False).Trim.ToUpper = "TAK" Then
             Form_Status_Dodaj_Opis("#PUżyję kontrahenta: !NIEOKREŚLONY!", False, "", False, False)
             rKontrahent_KNT = Uzyj_KNT_Nieokreslony(rKontrahent_KNT, pom_tab_TraNag_row)
         Else
@@ -97,7 +97,7 @@ Public Class Form1
                 rKontrahent_KNT = Podmioty.addNew
                 ' This acronym must match the "Dz." form used for lookup in Dodaj_Vat, otherwise
                 ' each import would create the contractor again.
-                rKontrahent_KNT.Akronim = ("Dz." & Mid(pom_tab_TraNag_row.Item(0) & "", 1, 20)).ToString
+                rKontrahent_KNT.Akronim = "Dz." & Mid(pom_tab_TraNag_row.Item(0) & "", 1, 20)
                 rKontrahent_KNT.Finalny = 1
                 rKontrahent_KNT.NipE = pom_tab_TraNag_row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim
 
@@ -108,11 +108,11 @@ Public Class Form1
                 rKontrahent_KNT.Nazwa2 = Mid(pom_tab_TraNag_row.Item(6) & "", 51, 50)
                 rKontrahent_KNT.Nazwa3 = Mid(pom_tab_TraNag_row.Item(6) & "", 101, 50)
 
-                rKontrahent_KNT.Adres.Ulica = (pom_tab_TraNag_row.Item(10) & "").ToString
-                rKontrahent_KNT.Adres.KodPocztowyZKreska = (pom_tab_TraNag_row.Item(8) & "").ToString
+                rKontrahent_KNT.Adres.Ulica = pom_tab_TraNag_row.Item(10) & ""
+                rKontrahent_KNT.Adres.KodPocztowyZKreska = pom_tab_TraNag_row.Item(8) & ""
 
-                rKontrahent_KNT.Adres.Miasto = (pom_tab_TraNag_row.Item(9) & "").ToString
-                rKontrahent_KNT.Adres.Poczta = (pom_tab_TraNag_row.Item(9) & "").ToString
+                rKontrahent_KNT.Adres.Miasto = pom_tab_TraNag_row.Item(9) & ""
+                rKontrahent_KNT.Adres.Poczta = pom_tab_TraNag_row.Item(9) & ""
 
                 sesja_KNT.Save()
                 Form_Status_Dodaj_Opis("#PDodano kontrahenta: " & pom_tab_TraNag_row.Item(6) & "", False, "", False, False)
@@ -148,10 +148,10 @@ Public Class Form1
         rKontrahent_KNT.Nazwa2 = Mid(pom_tab_TraNag_row.Item(6) & "", 51, 50)
         rKontrahent_KNT.Nazwa3 = Mid(pom_tab_TraNag_row.Item(6) & "", 101, 50)
 
-        rKontrahent_KNT.Adres.Ulica = (pom_tab_TraNag_row.Item(10) & "").ToString
-        rKontrahent_KNT.Adres.KodPocztowyZKreska = (pom_tab_TraNag_row.Item(8) & "").ToString
-        rKontrahent_KNT.Adres.Miasto = (pom_tab_TraNag_row.Item(9) & "").ToString
-        rKontrahent_KNT.Adres.Poczta = (pom_tab_TraNag_row.Item(9) & "").ToString
+        rKontrahent_KNT.Adres.Ulica = pom_tab_TraNag_row.Item(10) & ""
+        rKontrahent_KNT.Adres.KodPocztowyZKreska = pom_tab_TraNag_row.Item(8) & ""
+        rKontrahent_KNT.Adres.Miasto = pom_tab_TraNag_row.Item(9) & ""
+        rKontrahent_KNT.Adres.Poczta = pom_tab_TraNag_row.Item(9) & ""
 
         Return rKontrahent_KNT
     End Function
@@ -305,7 +305,7 @@ Public Class Form1
                             ' exception is the signal to create a new one.
                             Try
                                 If RadioButton1.Checked Then
-                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Tekst_Filtra(("Dz." & Mid(row.Item(0) & "", 1, 20)).ToString) & "'")
+                                    rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & Tekst_Filtra("Dz." & Mid(row.Item(0) & "", 1, 20)) & "'")
                                 Else
                                     rKontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Nip='" & Tekst_Filtra(row.Item(7).ToString.Replace(" ", "").Replace("-", "").Trim) & "'")
                                 End If
@@ -332,21 +332,21 @@ Public Class Form1
                             vat.Korekta = IIf(row.Item(2).ToString.ToUpper = "FK", 1, 0)
                             ' The corrected document number is the current number without its
                             ' first three characters, e.g. "ABC123" gives "123".
-                            If vat.Korekta = 1 Then vat.KorektaDo = Mid((row.Item(1) & "").ToString.Trim, 4)
+                            If vat.Korekta = 1 Then vat.KorektaDo = Mid((row.Item(1) & "").Trim, 4)
 
                         End If
 
 
                         ' Every row of the same document adds one more element to the current
                         ' register entry.
-                        Dim element As VATElement = (CType(vat.Elementy.AddNew(), VATElement))
+                        Dim element As VATElement = vat.Elementy.AddNew()
 
                         Try
-                            Dim Kategoria As Kategoria = JK_OPT_Sesja.CreateObject("CDN.Kategorie").Item("Kat_Opis = '" & Tekst_Filtra((row.Item(17) & "").ToString.Trim) & "'")
+                            Dim Kategoria As Kategoria = JK_OPT_Sesja.CreateObject("CDN.Kategorie").Item("Kat_Opis = '" & Tekst_Filtra((row.Item(17) & "").Trim) & "'")
                             element.Kategoria = Kategoria
                         Catch ex As Exception
                             dodajopis("#PNie znalazłem kategorii: " & (row.Item(17) & "") & " - dodam tylko opis!")
-                            element.KatOpis = (row.Item(17) & "").ToString.Trim
+                            element.KatOpis = (row.Item(17) & "").Trim
                         End Try
                         ' Column 13 is the gross amount and column 15 the tax, both read as text;
                         ' swapping the dot for a comma makes the string-to-number conversion work
