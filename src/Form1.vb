@@ -158,13 +158,13 @@ Public Class Form1
 
 
     Private Sub Button_Wczytaj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Wczytaj.Click
-        Wczytaj_XLS()
+        Wczytaj_CSV()
     End Sub
 
     Private Sub Button_Zapisz_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_Zapisz.Click
-        Zapisz_XLS()
+        Importuj()
     End Sub
-    Private Sub Zapisz_XLS()
+    Private Sub Importuj()
         If JK_CDN_LogowanieAutomatyczne("KB;KP", Nothing) = True Then
             Dodaj_Vat()
             ' Once an import has run the file must be loaded again before another import.
@@ -199,7 +199,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Wczytaj_XLS()
+    Private Sub Wczytaj_CSV()
         _DataTable = New DataTable
         Button_Zapisz.Enabled = False
         OpenFileDialog1.Filter = "Plik CSV|*.csv"
